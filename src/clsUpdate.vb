@@ -63,17 +63,18 @@ Public Class clsUpdate
                 ' An unreachable list is not reported to the user; the check just yields "".
                 Return False
             End Try
-            Dim sr As New System.IO.StreamReader(byteStreamReturnValue)
-            While sr.Peek >= 0
-                ' Split() with no arguments splits on whitespace. Only lines with exactly two
-                ' fields, name and version, are kept. A repeated name makes Add throw into the
-                ' outer Catch, and the entries read so far still count.
-                Dim strCsv() As String = sr.ReadLine().Split()
-                If strCsv.Count = 2 Then
-                    dict.Add(strCsv(0), strCsv(1))
-                    blnHasContent = True
-                End If
-            End While
+            Using sr As New System.IO.StreamReader(byteStreamReturnValue)
+                While sr.Peek >= 0
+                    ' Split() with no arguments splits on whitespace. Only lines with exactly two
+                    ' fields, name and version, are kept. A repeated name makes Add throw into the
+                    ' outer Catch, and the entries read so far still count.
+                    Dim strCsv() As String = sr.ReadLine().Split()
+                    If strCsv.Count = 2 Then
+                        dict.Add(strCsv(0), strCsv(1))
+                        blnHasContent = True
+                    End If
+                End While
+            End Using
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try
