@@ -1,0 +1,49 @@
+' Stand-in for the server of the versions list (clsUpdate.VersionFile), which can't be reached from
+' here: answers every HTTP request on 127.0.0.1, on a free port, with the versions text it is given,
+' until it is disposed. Point System.Net.WebRequest.DefaultWebProxy at Address to reach it.
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+
+Public Class VersionListServer
+    Implements IDisposable
+    Private ReadOnly Listener As New TcpListener(IPAddress.Loopback, 0)
+    Private ReadOnly Versions As String
+
+    Public Sub New(Versions As String)
+        Me.Versions = Versions
+        Listener.Start()
+        Dim Serving As New Threading.Thread(AddressOf Serve) With {.IsBackground = True}
+        Serving.Start()
+    End Sub
+
+    Public ReadOnly Property Address As String
+        Get
+            Return $"http://127.0.0.1:{CType(Listener.LocalEndpoint, IPEndPoint).Port}/"
+        End Get
+    End Property
+
+    Private Sub Serve()
+        Try
+            While True
+                Using client = Listener.AcceptTcpClient(), stream = client.GetStream()
+                    Dim reader As New IO.StreamReader(stream)
+                    ' The request's head ends with an empty line; its path is not looked at.
+                    While reader.ReadLine() <> ""
+                    End While
+                    Dim body() As Byte = Encoding.UTF8.GetBytes(Versions)
+                    Dim head() As Byte = Encoding.ASCII.GetBytes(
+                        $"HTTP/1.1 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}Connection: close{vbCrLf}{vbCrLf}")
+                    stream.Write(head, 0, head.Length)
+                    stream.Write(body, 0, body.Length)
+                End Using
+            End While
+        Catch ex As Exception
+            ' Dispose stopped the listener.
+        End Try
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Listener.Stop()
+    End Sub
+End Class

@@ -1,0 +1,57 @@
+' All checks in one class: they share System.Net.WebRequest.DefaultWebProxy, so they run one by one.
+Public Class clsUpdateTests
+    Private Shared Function Check(Versions As String, ProgName As String, CurrentVersion As String) As String
+        Using server As New VersionListServer(Versions)
+            WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+            Return clsUpdate.CheckUpdate(ProgName, CurrentVersion)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub NewerListedVersionIsReturned()
+        Assert.Equal("1.2.0", Check("Prog 1.2.0", "Prog", "1.1.0"))
+        Assert.Equal("1.10.0", Check("Prog 1.10.0", "Prog", "1.9.0"))
+    End Sub
+
+    <Fact>
+    Public Sub NothingNewerGivesEmpty()
+        Assert.Equal("", Check("Prog 1.1.0", "Prog", "1.1.0"))
+        Assert.Equal("", Check("Prog 1.5.0", "Prog", "2.0.0"))
+        Assert.Equal("", Check("Prog 1.9.5", "Prog", "1.10.0"))
+        Assert.Equal("", Check("Other 2.0.0", "Prog", "1.1.0"))
+        Assert.Equal("", Check("", "Prog", "1.1.0"))
+    End Sub
+
+    <Fact>
+    Public Sub UnreachableListGivesEmpty()
+        Dim server As New VersionListServer("Prog 2.0.0")
+        WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+        server.Dispose()
+        Assert.Equal("", clsUpdate.CheckUpdate("Prog", "1.0.0"))
+    End Sub
+
+    <Fact>
+    Public Sub LinesThatAreNotNameAndVersionAreSkipped()
+        Dim Versions As String = $"Prog 2.0.0 beta{vbLf}Lone{vbLf}Other 2.0.0"
+        Assert.Equal("", Check(Versions, "Prog", "1.0.0"))
+        Assert.Equal("2.0.0", Check(Versions, "Other", "1.0.0"))
+    End Sub
+
+    <Fact>
+    Public Sub RepeatedChecksAgainstOneListAllAnswer()
+        Using server As New VersionListServer("Prog 2.0.0")
+            WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+            For i As Integer = 1 To 3
+                Assert.Equal("2.0.0", clsUpdate.CheckUpdate("Prog", "1.0.0"))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AssemblyIsCheckedByNameAndThreePartVersion()
+        Using server As New VersionListServer("DvdpRebootGuard.Tests 1.2.4")
+            WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+            Assert.Equal("1.2.4", clsUpdate.CheckUpdate(GetType(clsUpdateTests).Assembly))
+        End Using
+    End Sub
+End Class
