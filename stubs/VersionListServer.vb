@@ -32,8 +32,9 @@ Public Class VersionListServer
                     While reader.ReadLine() <> ""
                     End While
                     Dim body() As Byte = Encoding.UTF8.GetBytes(Versions)
+                    ' HTTP/1.0, so the client does not try to reuse a connection that is closed below.
                     Dim head() As Byte = Encoding.ASCII.GetBytes(
-                        $"HTTP/1.1 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}Connection: close{vbCrLf}{vbCrLf}")
+                        $"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}{vbCrLf}")
                     stream.Write(head, 0, head.Length)
                     stream.Write(body, 0, body.Length)
                 End Using
