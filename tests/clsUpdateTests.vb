@@ -1,8 +1,14 @@
 ' All checks in one class: they share System.Net.WebRequest.DefaultWebProxy, so they run one by one.
 Public Class clsUpdateTests
+    ' Starts a stand-in server for the list and points the proxy that clsUpdate's WebClient follows at it.
+    Private Shared Function Serve(Versions As String) As VersionListServer
+        Dim server As New VersionListServer(Versions)
+        WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+        Return server
+    End Function
+
     Private Shared Function Check(Versions As String, ProgName As String, CurrentVersion As String) As String
-        Using server As New VersionListServer(Versions)
-            WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+        Using Serve(Versions)
             Return clsUpdate.CheckUpdate(ProgName, CurrentVersion)
         End Using
     End Function
@@ -24,9 +30,7 @@ Public Class clsUpdateTests
 
     <Fact>
     Public Sub UnreachableListGivesEmpty()
-        Dim server As New VersionListServer("Prog 2.0.0")
-        WebRequest.DefaultWebProxy = New WebProxy(server.Address)
-        server.Dispose()
+        Serve("Prog 2.0.0").Dispose()
         Assert.Equal("", clsUpdate.CheckUpdate("Prog", "1.0.0"))
     End Sub
 
@@ -39,8 +43,7 @@ Public Class clsUpdateTests
 
     <Fact>
     Public Sub RepeatedChecksAgainstOneListAllAnswer()
-        Using server As New VersionListServer("Prog 2.0.0")
-            WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+        Using Serve("Prog 2.0.0")
             For i As Integer = 1 To 3
                 Assert.Equal("2.0.0", clsUpdate.CheckUpdate("Prog", "1.0.0"))
             Next
@@ -49,8 +52,7 @@ Public Class clsUpdateTests
 
     <Fact>
     Public Sub AssemblyIsCheckedByNameAndThreePartVersion()
-        Using server As New VersionListServer("DvdpRebootGuard.Tests 1.2.4")
-            WebRequest.DefaultWebProxy = New WebProxy(server.Address)
+        Using Serve("DvdpRebootGuard.Tests 1.2.4")
             Assert.Equal("1.2.4", clsUpdate.CheckUpdate(GetType(clsUpdateTests).Assembly))
         End Using
     End Sub
