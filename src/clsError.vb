@@ -3,6 +3,6 @@
 ''' </summary>
 Public Class clsError
     Public Shared Sub ShowError(ex As Exception)
-        MessageBox.Show(ex.Message, "DvdpRebootGuard", MessageBoxButton.OK, MessageBoxImage.Error)
+        MessageBox.Show(ex.Message, My.Application.Info.ProductName, MessageBoxButton.OK, MessageBoxImage.Error)
     End Sub
 End Class
