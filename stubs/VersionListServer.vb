@@ -8,10 +8,13 @@ Imports System.Text
 Public Class VersionListServer
     Implements IDisposable
     Private ReadOnly Listener As New TcpListener(IPAddress.Loopback, 0)
-    Private ReadOnly Versions As String
+    Private ReadOnly Response() As Byte
 
     Public Sub New(Versions As String)
-        Me.Versions = Versions
+        Dim body() As Byte = Encoding.UTF8.GetBytes(Versions)
+        ' HTTP/1.0, so the client does not try to reuse a connection that is closed after each answer.
+        Response = Encoding.ASCII.GetBytes(
+            $"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}{vbCrLf}").Concat(body).ToArray()
         Listener.Start()
         Dim Serving As New Threading.Thread(AddressOf Serve) With {.IsBackground = True}
         Serving.Start()
@@ -31,12 +34,7 @@ Public Class VersionListServer
                     ' The request's head ends with an empty line; its path is not looked at.
                     While reader.ReadLine() <> ""
                     End While
-                    Dim body() As Byte = Encoding.UTF8.GetBytes(Versions)
-                    ' HTTP/1.0, so the client does not try to reuse a connection that is closed below.
-                    Dim head() As Byte = Encoding.ASCII.GetBytes(
-                        $"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}{vbCrLf}")
-                    stream.Write(head, 0, head.Length)
-                    stream.Write(body, 0, body.Length)
+                    stream.Write(Response, 0, Response.Length)
                 End Using
             End While
         Catch ex As Exception
