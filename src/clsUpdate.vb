@@ -64,15 +64,19 @@ Public Class clsUpdate
                 Return False
             End Try
             Using sr As New System.IO.StreamReader(byteStreamReturnValue)
-                While sr.Peek >= 0
+                ' ReadLine gives Nothing only at the end of the list, whereas Peek gives -1 as soon as
+                ' a read over the network comes back short.
+                Dim strLine As String = sr.ReadLine()
+                While strLine IsNot Nothing
                     ' Split() with no arguments splits on whitespace. Only lines with exactly two
                     ' fields, name and version, are kept. A repeated name makes Add throw into the
                     ' outer Catch, and the entries read so far still count.
-                    Dim strCsv() As String = sr.ReadLine().Split()
+                    Dim strCsv() As String = strLine.Split()
                     If strCsv.Count = 2 Then
                         dict.Add(strCsv(0), strCsv(1))
                         blnHasContent = True
                     End If
+                    strLine = sr.ReadLine()
                 End While
             End Using
         Catch ex As Exception

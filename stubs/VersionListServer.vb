@@ -1,6 +1,6 @@
 ' Stand-in for the server of the versions list (clsUpdate.VersionFile), which can't be reached from
 ' here: answers every HTTP request on 127.0.0.1, on a free port, with the versions text it is given,
-' until it is disposed. Point System.Net.WebRequest.DefaultWebProxy at Address to reach it.
+' written in the parts it is given with a pause between them, until it is disposed. Point System.Net.WebRequest.DefaultWebProxy at Address to reach it.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
@@ -8,13 +8,13 @@ Imports System.Text
 Public Class VersionListServer
     Implements IDisposable
     Private ReadOnly Listener As New TcpListener(IPAddress.Loopback, 0)
-    Private ReadOnly Response() As Byte
+    Private ReadOnly Response As New List(Of Byte())
 
-    Public Sub New(Versions As String)
-        Dim body() As Byte = Encoding.UTF8.GetBytes(Versions)
+    Public Sub New(ParamArray Parts() As String)
+        Dim body() As Byte = Encoding.UTF8.GetBytes(String.Concat(Parts))
         ' HTTP/1.0, so the client does not try to reuse a connection that is closed after each answer.
-        Response = Encoding.ASCII.GetBytes(
-            $"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}{vbCrLf}").Concat(body).ToArray()
+        Response.Add(Encoding.ASCII.GetBytes($"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}{vbCrLf}"))
+        Response.AddRange(Parts.Select(Function(part) Encoding.UTF8.GetBytes(part)))
         Listener.Start()
         Dim Serving As New Threading.Thread(AddressOf Serve) With {.IsBackground = True}
         Serving.Start()
@@ -34,7 +34,10 @@ Public Class VersionListServer
                     ' The request's head ends with an empty line; its path is not looked at.
                     While reader.ReadLine() <> ""
                     End While
-                    stream.Write(Response, 0, Response.Length)
+                    For Each part As Byte() In Response
+                        stream.Write(part, 0, part.Length)
+                        Threading.Thread.Sleep(50)
+                    Next
                 End Using
             End While
         Catch ex As Exception

@@ -1,7 +1,7 @@
 ' All checks in one class: they share System.Net.WebRequest.DefaultWebProxy, so they run one by one.
 Public Class clsUpdateTests
     ' Starts a stand-in server for the list and points the proxy that clsUpdate's WebClient follows at it.
-    Private Shared Function Serve(Versions As String) As VersionListServer
+    Private Shared Function Serve(ParamArray Versions() As String) As VersionListServer
         Dim server As New VersionListServer(Versions)
         WebRequest.DefaultWebProxy = New WebProxy(server.Address)
         Return server
@@ -17,6 +17,10 @@ Public Class clsUpdateTests
     Public Sub NewerListedVersionIsReturned()
         Assert.Equal("1.2.0", Check("Prog 1.2.0", "Prog", "1.1.0"))
         Assert.Equal("1.10.0", Check("Prog 1.10.0", "Prog", "1.9.0"))
+        ' A list that arrives in several reads is read to its end.
+        Using Serve($"Prog 1.0.0{vbLf}", "Other 2.0.0")
+            Assert.Equal("2.0.0", clsUpdate.CheckUpdate("Other", "1.0.0"))
+        End Using
     End Sub
 
     <Fact>
