@@ -19,6 +19,7 @@ Class MainWindow
             If key.GetValueNames.Contains(cWatcherName) = True Then
                 key.DeleteValue(cWatcherName)
             End If
+            key.Close()
             ' Wait to let Process Killed
             System.Threading.Thread.Sleep(100)
             CheckStatus()
@@ -37,6 +38,7 @@ Class MainWindow
             If key.GetValueNames.Contains(cWatcherName) = False Then
                 key.SetValue(cWatcherName, $"{StrFolder}\{cWatcherName}.exe")
             End If
+            key.Close()
             CheckStatus()
         Catch ex As Exception
             clsError.ShowError(ex)
