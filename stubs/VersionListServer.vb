@@ -1,6 +1,7 @@
 ' Stand-in for the server of the versions list (clsUpdate.VersionFile), which can't be reached from
 ' here: answers every HTTP request on 127.0.0.1, on a free port, with the versions text it is given,
-' written in the parts it is given with a pause between them, until it is disposed. Point System.Net.WebRequest.DefaultWebProxy at Address to reach it.
+' written in the parts it is given with a pause between them, until it is disposed. Point
+' System.Net.WebRequest.DefaultWebProxy at Address to reach it.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
@@ -13,8 +14,9 @@ Public Class VersionListServer
     Public Sub New(ParamArray Parts() As String)
         Dim body() As Byte = Encoding.UTF8.GetBytes(String.Concat(Parts))
         ' HTTP/1.0, so the client does not try to reuse a connection that is closed after each answer.
-        Response.Add(Encoding.ASCII.GetBytes($"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}{vbCrLf}"))
-        Response.AddRange(Parts.Select(Function(part) Encoding.UTF8.GetBytes(part)))
+        Dim head As String = $"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}{vbCrLf}"
+        ' The head goes out with the first part, so a list given in one part is written at once.
+        Response.AddRange(Parts.Select(Function(part, i) Encoding.UTF8.GetBytes(If(i = 0, head, "") & part)))
         Listener.Start()
         Dim Serving As New Threading.Thread(AddressOf Serve) With {.IsBackground = True}
         Serving.Start()
@@ -35,8 +37,8 @@ Public Class VersionListServer
                     While reader.ReadLine() <> ""
                     End While
                     For Each part As Byte() In Response
+                        If part IsNot Response(0) Then Threading.Thread.Sleep(50)
                         stream.Write(part, 0, part.Length)
-                        Threading.Thread.Sleep(50)
                     Next
                 End Using
             End While
